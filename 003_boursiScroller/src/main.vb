@@ -36,10 +36,10 @@ Partial Public Class main
             While fi.MoveNext
                 Dim pluginName As String
                 Try
-                    ' The file ".\quotes.plugin.dll" yields "quotes". That name is used to load
+                    ' The file "./quotes.plugin.dll" yields "quotes". That name is used to load
                     ' the file and as the class name to create, so the class must carry the file's
                     ' prefix.
-                    pluginName = fi.Current.ToString.Replace(".plugin.dll", "").Replace(".\", "")
+                    pluginName = Path.GetFileName(fi.Current.ToString).Replace(".plugin.dll", "")
                     Dim pluginAssembly As [Assembly] = [Assembly].LoadFrom(pluginName & ".plugin.dll")
                     ' Each plugin constructor gets the scroller as its only argument.
                     constArgs = New Object(0) {scroller}

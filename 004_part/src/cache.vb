@@ -136,7 +136,7 @@ Public NotInheritable Class Cache
             Do
                 i = lcStream.Read(bytData, 0, bytData.Length)
                 If i > 0 Then
-                    Marshal.Copy(bytData, 0, New IntPtr(located.ToInt32() + intWrittenBytes), i)
+                    Marshal.Copy(bytData, 0, New IntPtr(located.ToInt64() + intWrittenBytes), i)
                     intWrittenBytes = intWrittenBytes + i
                 End If
             Loop While i = bytData.Length
@@ -263,7 +263,7 @@ Public NotInheritable Class Cache
                 End If
 
                 bytData = New Byte(lcLength) {}
-                Marshal.Copy(New IntPtr(located.ToInt32 + 4), bytData, 0, lcLength)
+                Marshal.Copy(New IntPtr(located.ToInt64 + 4), bytData, 0, lcLength)
 
                 ' Once we read a resource, we need to "rewind" the stream 
                 ' to the beginning. To avoid complex logic, we will load the

@@ -368,7 +368,7 @@ Public Class scrollTicker
     ''' </summary>
     Private Sub init()
         For lint_index As Integer = 0 To Me.patternCount - 1
-            mobj_patterns.Add(mobj_syndication.pattern(lint_index).name, "0")
+            mobj_patterns.Add(mobj_syndication.searchPattern(lint_index).name, "0")
         Next
         For lint_index As Integer = 0 To Me.maskCount - 1
             mobj_captions.Add("")
@@ -508,14 +508,14 @@ Public Class scrollTicker
                         End If
                         lbln_retry = False
                         ' Multiline lets ^ and $ match at every line of the page.
-                        lobj_regex = New Regex(mobj_syndication.pattern(lint_index).pattern, RegexOptions.Multiline Or RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
+                        lobj_regex = New Regex(mobj_syndication.searchPattern(lint_index).pattern, RegexOptions.Multiline Or RegexOptions.IgnoreCase Or RegexOptions.CultureInvariant)
                         lobj_match = lobj_regex.Match(lstr_response)
                         If (lobj_match.Success) Then
                             Try
                                 ' Capture group 1 holds the value, and HTML entities are decoded
                                 ' before it is stored.
                                 lstr_matchedValue = System.Web.HttpUtility.HtmlDecode(lobj_match.Groups(1).Value)
-                                Me.pattern(mobj_syndication.pattern(lint_index).name) = lstr_matchedValue
+                                Me.pattern(mobj_syndication.searchPattern(lint_index).name) = lstr_matchedValue
                                 ' A later success clears the error, so the error shown reflects
                                 ' the last pattern that failed.
                                 Me.errorMessage = Nothing
@@ -531,7 +531,7 @@ Public Class scrollTicker
                             ' The handler gets the attempt count and sets lbln_retry to fetch
                             ' again and rerun the same pattern. It has to clear it at some point
                             ' to end the loop.
-                            scroll.raiseTickerSyndicationError(Me, mobj_syndication.pattern(lint_index), lstr_response, lint_retryTimes, lbln_retry)
+                            scroll.raiseTickerSyndicationError(Me, mobj_syndication.searchPattern(lint_index), lstr_response, lint_retryTimes, lbln_retry)
                         End If
                         lint_retryTimes += 1
                     Loop While lbln_retry

@@ -9,47 +9,6 @@ Public Enum colorTypes
   e_ok
 End Enum
 
-#Region " delegates declarations "
-Public Delegate Sub onClosingEventHandler()
-Public Delegate Sub onMenuPopupEventHandler(ByVal abln_trayIcon As Boolean)
-Public Delegate Sub onSyndicationStartEventHandler()
-Public Delegate Sub onSyndicationEndEventHandler()
-
-''' <summary>
-''' The page is passed by reference so handlers can replace it before the caller gets it.
-''' </summary>
-Public Delegate Sub onHttpHtmlResponseEventHandler(ByVal webRequest As Net.WebRequest, ByRef astr_html As String)
-Public Delegate Sub onHttpConnectionEventHandler( _
-                                       ByVal webRequest As Net.WebRequest, _
-                                       ByRef abln_abortConnection As Boolean)
-
-''' <summary>
-''' Setting abort stops the bitmap from being copied to the screen.
-''' </summary>
-Public Delegate Sub onDrawingEventHandler(ByVal aobj_bitmap As Bitmap, ByRef abln_abort As Boolean)
-Public Delegate Sub onHotKeyEventHandler(sender As Object, e As HotKeyPressedEventArgs)
-
-Public Delegate Sub onNewTickerCreationEventHandler(ByVal aobj_scrollTicker As scrollTicker)
-Public Delegate Sub onNewPatternChangeEventHandler(ByVal aobj_scrollTicker As scrollTicker, ByRef astr_pattern As String, ByRef astr_value As String)
-
-Public Delegate Sub onNewTickerValueEventHandler(ByVal aobj_scrollTicker As scrollTicker, ByRef adbl_value As Double)
-
-Public Delegate Sub onScrollClickEventHandler(ByVal aobj_scrollMessage As scrollMessage)
-''' <summary>
-''' Handlers can ask for the scroller to be hidden through the reference flag.
-''' </summary>
-Public Delegate Sub onScrollDoubleClickEventHandler(ByVal aobj_scrollMessage As scrollMessage, ByRef abln_hideScroller As Boolean)
-
-Public Delegate Sub onTickerSyndicationEventHandler(ByVal aobj_scrollTicker As scrollTicker, ByRef abln_abort As Boolean)
-''' <summary>
-''' Handlers get the retry count and decide, through abln_retry, whether to try again.
-''' </summary>
-Public Delegate Sub onTickerSyndicationErrorEventHandler( _
- ByVal aobj_scrollTicker As scrollTicker, ByVal aobj_pattern As Pattern, _
- ByVal astr_Html As String, ByVal aint_retryCount As Integer, ByRef abln_retry As Boolean)
-
-#End Region
-
 ''' <summary>
 ''' The collection holds scrollTicker and scrollMessage objects. Every loop treats any item that is
 ''' not a scrollTicker as a scrollMessage.
@@ -607,8 +566,9 @@ Public Class scroller
     lobj_fntArray = New String() {"digital_dream.ttf"}
     mobj_fntFC = fnc.getFont(lobj_fntArray)
     ' The font family comes from the first entry of the private collection, so getFont must return
-    ' at least one family.
-    aobj_font = New Font(mobj_fntFC.Families(0), aint_fontSize, FontStyle.Regular, GraphicsUnit.Point)
+    ' at least one family. It is taken by name: Mono's libgdiplus draws a private collection's
+    ' family as boxes, and the name also finds the copy that AddFontMemResourceEx registered.
+    aobj_font = New Font(mobj_fntFC.Families(0).Name, aint_fontSize, FontStyle.Regular, GraphicsUnit.Point)
   End Sub
 
   Public Sub raiseScrollDoubleClick(ByVal aobj_scrollMessage As scrollMessage, ByRef abln_hideScroller As Boolean)

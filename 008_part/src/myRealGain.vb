@@ -141,9 +141,9 @@ Public Class myRealGain
                 ' The fee is taken once per position, not per share.
                 ldbl_realPrice = ldbl_gain - ldbl_brokerCost
 
-                aobj_scrollTicker.set_pattern("my_transaction", False, fnc.getFormattedValue(ldbl_totalPrice))
-                aobj_scrollTicker.set_pattern(mstr_impactedPattern, True, fnc.getFormattedValue(ldbl_realPrice))
-                aobj_scrollTicker.set_pattern("my_cost", False, fnc.getFormattedValue(ldbl_brokerCost))
+                aobj_scrollTicker.pattern("my_transaction", False) = fnc.getFormattedValue(ldbl_totalPrice)
+                aobj_scrollTicker.pattern(mstr_impactedPattern, True) = fnc.getFormattedValue(ldbl_realPrice)
+                aobj_scrollTicker.pattern("my_cost", False) = fnc.getFormattedValue(ldbl_brokerCost)
 
             Catch
 
