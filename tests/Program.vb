@@ -130,7 +130,7 @@ Public Module Program
 
     ''' <summary>The alert windows open now: their texts, or the panel that one of them holds.</summary>
     Public Function AlertTexts() As List(Of String)
-        Return OnUI(Function() Application.OpenForms.OfType(Of formAlert)().Select(Function(f) f.caption).ToList())
+        Return OnUI(Function() Application.OpenForms.OfType(Of formAlert)().Where(Function(f) f.Controls.ContainsKey("LabelAlert")).Select(Function(f) f.caption).ToList())
     End Function
 
     Public Function Panel(ByVal name As String) As Control
