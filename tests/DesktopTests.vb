@@ -31,9 +31,8 @@ Public Class DesktopTests
             ' Double-click hides the bar; a left click on the tray icon shows it.
             OnUI(Sub() GetType(Form).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lobj_bar, {EventArgs.Empty}))
             WaitFor(Function() Not lobj_bar.Visible)
-            Dim lobj_icon As NotifyIcon = OnUI(Function() CType(GetType(scrollerForm).GetField("mobj_notifyIconScroller", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lobj_bar), NotifyIcon))
-            Dim lobj_window As Form = OnUI(Function() CType(GetType(NotifyIcon).GetField("window", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(lobj_icon), Form))
-            XDoTool("mousemove --window " & OnUI(Function() lobj_window.Handle.ToInt64()) & " 4 4 click 1")
+            ' The icon is the only one in the tray that stubs/test.sh starts at the bottom right.
+            XDoTool("mousemove 1267 708 sleep 0.3 click 1")
             WaitFor(Function() lobj_bar.Visible AndAlso lobj_bar.Left = 0)
         Finally
             CloseBar(lobj_bar)
@@ -46,12 +45,12 @@ Public Class DesktopTests
         Dim lobj_bar = StartBar()
         Try
             WaitFor(Function() lobj_bar.Left = 0)
-            XDoTool("mousemove 600 10 mousedown 1 mousemove 640 10 mousemove 680 40 mouseup 1")
+            XDoTool("mousemove 600 10 sleep 0.3 mousedown 1 sleep 0.3 mousemove 640 10 sleep 0.3 mousemove 680 40 sleep 0.3 mouseup 1")
             WaitFor(Function() lobj_bar.scroller.speed = 5 AndAlso lobj_bar.scroller.fontSize > 12)
             ClickMenu(lobj_bar, "Lock Speed")
             ClickMenu(lobj_bar, "Lock size")
             Dim lint_size As Integer = OnUI(Function() lobj_bar.scroller.fontSize)
-            XDoTool("mousemove 600 10 mousedown 1 mousemove 560 10 mousemove 560 60 mouseup 1")
+            XDoTool("mousemove 600 10 sleep 0.3 mousedown 1 sleep 0.3 mousemove 560 10 sleep 0.3 mousemove 560 60 sleep 0.3 mouseup 1")
             Threading.Thread.Sleep(500)
             OnUI(Sub()
                      Assert.Equal(5.0F, lobj_bar.scroller.speed)
