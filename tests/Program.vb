@@ -28,16 +28,22 @@ Public Module Program
         mobj_server.Start()
         Dim lobj_ready As New ManualResetEvent(False)
         Dim lobj_marshal As Control = Nothing
+        Dim lobj_failure As Exception = Nothing
         Dim lobj_thread As New Thread(Sub()
-                                          lobj_marshal = New Control()
-                                          lobj_marshal.CreateControl()
+                                          Try
+                                              lobj_marshal = New Control()
+                                              lobj_marshal.CreateControl()
+                                          Catch ex As Exception
+                                              lobj_failure = ex
+                                          End Try
                                           lobj_ready.Set()
-                                          Application.Run()
+                                          If lobj_failure Is Nothing Then Application.Run()
                                       End Sub)
         lobj_thread.IsBackground = True
         lobj_thread.SetApartmentState(ApartmentState.STA)
         lobj_thread.Start()
         lobj_ready.WaitOne()
+        If lobj_failure IsNot Nothing Then Throw lobj_failure
         mobj_marshal = lobj_marshal
     End Sub
 
