@@ -7,6 +7,6 @@ if [ -z "$DISPLAY" ]; then
 fi
 export PATH="$here/stubs/browser:$PATH" MONO_IOMAP=all
 cd "$here/bin" || exit 1
-pgrep -x trayer >/dev/null || { trayer --edge bottom --align right --widthtype pixel --width 64 --height 24 --transparent false & sleep 1; }
+xdotool search --class trayer >/dev/null 2>&1 || { trayer --edge bottom --align right --widthtype pixel --width 64 --height 24 --transparent false & sleep 1; }
 curl -s -o /dev/null http://127.0.0.1:18642/update || { mono quoteServer.exe 18642 "$here/stubs/site" & sleep 1; }
 exec mono boursiScroller.exe

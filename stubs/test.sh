@@ -5,5 +5,5 @@ if [ -z "${DISPLAY:-}" ]; then
   exec xvfb-run -a -s "-screen 0 1280x720x24" bash "$0" "$@"
 fi
 cd "$here/bin" || exit 1
-pgrep -x trayer >/dev/null || { trayer --edge bottom --align right --widthtype pixel --width 64 --height 24 --transparent false & sleep 1; }
+xdotool search --class trayer >/dev/null 2>&1 || { trayer --edge bottom --align right --widthtype pixel --width 64 --height 24 --transparent false & sleep 1; }
 MONO_IOMAP=all mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" tests.dll -noshadow -parallel none "$@"
