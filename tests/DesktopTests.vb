@@ -59,6 +59,8 @@ Public Class DesktopTests
             XDoTool("mousemove 600 10 sleep 1 mousemove 610 10")
             WaitFor(Function() lobj_bar.Opacity > 0.95)
         Finally
+            ' The pointer leaves the bar, so that it selects nothing in the next tests.
+            XDoTool("mousemove 600 400")
             CloseBar(lobj_bar)
         End Try
     End Sub

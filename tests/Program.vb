@@ -107,7 +107,11 @@ Public Module Program
                  Using lobj_bitmap As New Bitmap(bar.Width, 24), lobj_graphics As Graphics = Graphics.FromImage(lobj_bitmap)
                      For lint_x As Integer = 0 To bar.Width Step 4
                          bar.scroller.draw(lobj_graphics, lint_x)
-                         If bar.scroller.selectedMessage IsNot Nothing AndAlso bar.scroller.selectedMessage.name.StartsWith(name) Then Exit Sub
+                         If bar.scroller.selectedMessage IsNot Nothing AndAlso bar.scroller.selectedMessage.name.StartsWith(name) Then
+                             ' The cursor rests there, as a hover leaves it, so the next paints keep it selected.
+                             GetType(scrollerForm).GetField("mint_lastKnownX", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(bar, lint_x)
+                             Exit Sub
+                         End If
                      Next
                  End Using
                  Throw New InvalidOperationException(name & " is not in the bar")
