@@ -65,7 +65,7 @@ Partial Class dataAlertForm
         Me.ButtonSave.Font = New System.Drawing.Font("Trebuchet MS", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ButtonSave.Location = New System.Drawing.Point(320, 126)
         Me.ButtonSave.Name = "ButtonSave"
-        Me.ButtonSave.Size = New System.Drawing.Size(96, 24)
+        Me.ButtonSave.Size = New System.Drawing.Size(96, 26)
         Me.ButtonSave.TabIndex = 2
         'TextBoxUp
         Me.TextBoxUp.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle

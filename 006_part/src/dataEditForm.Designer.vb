@@ -152,21 +152,21 @@ Partial Class dataEditForm
         Me.ButtonApply.FlatStyle = System.Windows.Forms.FlatStyle.Popup
         Me.ButtonApply.Location = New System.Drawing.Point(120, 136)
         Me.ButtonApply.Name = "ButtonApply"
-        Me.ButtonApply.Size = New System.Drawing.Size(96, 24)
+        Me.ButtonApply.Size = New System.Drawing.Size(96, 26)
         Me.ButtonApply.TabIndex = 17
         'ButtonSave
         Me.ButtonSave.Font = New System.Drawing.Font("Trebuchet MS", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ButtonSave.FlatStyle = System.Windows.Forms.FlatStyle.Popup
         Me.ButtonSave.Location = New System.Drawing.Point(224, 136)
         Me.ButtonSave.Name = "ButtonSave"
-        Me.ButtonSave.Size = New System.Drawing.Size(96, 24)
+        Me.ButtonSave.Size = New System.Drawing.Size(96, 26)
         Me.ButtonSave.TabIndex = 18
         'ButtonDelete
         Me.ButtonDelete.Font = New System.Drawing.Font("Trebuchet MS", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ButtonDelete.FlatStyle = System.Windows.Forms.FlatStyle.Popup
         Me.ButtonDelete.Location = New System.Drawing.Point(328, 136)
         Me.ButtonDelete.Name = "ButtonDelete"
-        Me.ButtonDelete.Size = New System.Drawing.Size(96, 24)
+        Me.ButtonDelete.Size = New System.Drawing.Size(96, 26)
         Me.ButtonDelete.TabIndex = 19
         'dataEditForm
         Me.Controls.Add(Me.LabelName)
@@ -189,6 +189,7 @@ Partial Class dataEditForm
         Me.Controls.Add(Me.ButtonApply)
         Me.Controls.Add(Me.ButtonSave)
         Me.Controls.Add(Me.ButtonDelete)
+        Me.Font = New System.Drawing.Font("Trebuchet MS", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Name = "dataEditForm"
         Me.Size = New System.Drawing.Size(424, 164)
         Me.ResumeLayout(False)
