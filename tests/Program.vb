@@ -100,22 +100,24 @@ Public Module Program
              End Sub)
     End Sub
 
-    ''' <summary>Makes the message under test the one under the cursor, as the bar's paint does.</summary>
+    ''' <summary>Makes the message under test the one under the cursor, as the bar's paint does,
+    ''' letting the bar scroll on until the message is on screen.</summary>
     Public Sub SelectMessage(ByVal bar As scrollerForm, ByVal name As String)
-        OnUI(Sub()
-                 bar.scroller.paused = True
-                 Using lobj_bitmap As New Bitmap(bar.Width, 24), lobj_graphics As Graphics = Graphics.FromImage(lobj_bitmap)
-                     For lint_x As Integer = 0 To bar.Width Step 4
-                         bar.scroller.draw(lobj_graphics, lint_x)
-                         If bar.scroller.selectedMessage IsNot Nothing AndAlso bar.scroller.selectedMessage.name.StartsWith(name) Then
-                             ' The cursor rests there, as a hover leaves it, so the next paints keep it selected.
-                             GetType(scrollerForm).GetField("mint_lastKnownX", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(bar, lint_x)
-                             Exit Sub
-                         End If
-                     Next
-                 End Using
-                 Throw New InvalidOperationException(name & " is not in the bar")
-             End Sub)
+        WaitFor(Function()
+                    bar.scroller.paused = True
+                    Using lobj_bitmap As New Bitmap(bar.Width, 24), lobj_graphics As Graphics = Graphics.FromImage(lobj_bitmap)
+                        For lint_x As Integer = 0 To bar.Width Step 4
+                            bar.scroller.draw(lobj_graphics, lint_x)
+                            If bar.scroller.selectedMessage IsNot Nothing AndAlso bar.scroller.selectedMessage.name.StartsWith(name) Then
+                                ' The cursor rests there, as a hover leaves it, so the next paints keep it selected.
+                                GetType(scrollerForm).GetField("mint_lastKnownX", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(bar, lint_x)
+                                Return True
+                            End If
+                        Next
+                    End Using
+                    bar.scroller.paused = False
+                    Return False
+                End Function, 60)
     End Sub
 
     ''' <summary>Opens the context menu as a right click on the bar does, and clicks an item.</summary>

@@ -596,17 +596,21 @@ Public Class scrollerForm
         Catch
         End Try
     End Sub
+    Private Sub setTrayIcon(ByVal aint_index As Integer)
+        ' connect runs on its own thread: the tray icon is changed on the bar's thread, which paints it.
+        Me.BeginInvoke(New MethodInvoker(Sub() mobj_notifyIconScroller.Icon = mobj_icon(aint_index)))
+    End Sub
     Private Sub connect()
         While mbln_httpThread
             Try
-                mobj_notifyIconScroller.Icon = mobj_icon(1)
+                setTrayIcon(1)
                 Me.scroller.syndicateAllTickers()
                 ' Icon 1 marks a refresh in progress. Afterwards, icon 0 means shown and icon 2
                 ' means hidden or hiding.
                 If MyBase.Visible And Not Me.scroller.direction = Direction.E_LEFT Then
-                    mobj_notifyIconScroller.Icon = mobj_icon(0)
+                    setTrayIcon(0)
                 Else
-                    mobj_notifyIconScroller.Icon = mobj_icon(2)
+                    setTrayIcon(2)
                 End If
 
                 Dim lint_boucle As Integer
