@@ -92,6 +92,30 @@ Public Class DesktopTests
     End Sub
 
     <Fact>
+    Public Sub TheMenuActsOnTheRightClickedMessageWhileTheBarScrollsOn()
+        ResetSettings()
+        Dim lobj_bar = StartBar()
+        Try
+            WaitFor(Function() lobj_bar.Left = 0)
+            ' The pointer rests on the bar until the plain message starts to scroll under it.
+            XDoTool("mousemove 600 10")
+            WaitFor(Function() lobj_bar.scroller.selectedMessage IsNot Nothing AndAlso Not lobj_bar.scroller.selectedMessage.name.StartsWith("Welcome"), 60)
+            WaitFor(Function() lobj_bar.scroller.selectedMessage.name.StartsWith("Welcome"), 60)
+            ' A right click, the menu stays open while the bar scrolls on, then "Delete message",
+            ' second below "New", is picked.
+            XDoTool("click 3 sleep 3 mousemove 650 42 sleep 0.3 click 1")
+            WaitFor(Function() Not lobj_bar.scroller.OfType(Of scrollMessage)().Any(Function(m) m.name.StartsWith("Welcome")))
+            OnUI(Sub()
+                     Assert.Equal(2, lobj_bar.scroller.OfType(Of scrollTicker)().Count())
+                     Assert.Contains(lobj_bar.scroller.OfType(Of scrollMessage)(), Function(m) m.name.StartsWith("Portfolio"))
+                 End Sub)
+        Finally
+            XDoTool("key Escape mousemove 600 400")
+            CloseBar(lobj_bar)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnAlertRaisedFromAnotherThreadOpensTheAlertWindow()
         ResetSettings()
         Dim lobj_bar = StartBar()

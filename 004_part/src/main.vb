@@ -712,6 +712,9 @@ Public Class scrollerForm
         If Not Me.visible Then
             Me.visible = True
         End If
+        ' The menu takes the pointer, so the bar leaves as Windows has it (Mono raises no MouseLeave
+        ' here) and keeps the right-clicked message selected while the menu is open.
+        Me.OnMouseLeave(EventArgs.Empty)
         mobj_contextMenu.Show(Me, Me.PointToClient(Cursor.Position))
     End Sub
 End Class
