@@ -86,6 +86,18 @@ Public Class DesktopTests
             Dim lobj_next = StartBar(False)
             OnUI(Sub() Assert.Equal("boursiScroller.xml", lobj_next.scroller.xml.xmlFile))
             CloseBar(lobj_next)
+            ' Started from another folder, the bar saves into the settings file it read.
+            ResetSettings()
+            Environment.CurrentDirectory = Path.GetTempPath()
+            Try
+                lobj_next = StartBar(False)
+                ClickMenu(lobj_next, "Stay on top")
+                ClickMenu(lobj_next, "Save configuration")
+            Finally
+                Environment.CurrentDirectory = Folder
+                CloseBar(lobj_next)
+            End Try
+            Assert.Contains("ontop=""False""", SavedSettings())
         Finally
             CloseBar(lobj_bar)
         End Try

@@ -22,14 +22,14 @@ Public Class EditTests
             ClickMenu(lobj_bar, "Edit Beta")
             Dim lobj_panel As Control = Panel("dataEditForm")
             OnUI(Sub() Assert.Equal("BETA", Field(lobj_panel, "TextBoxCode").Text))
-            Apply(lobj_panel, "ButtonSave", "TextBoxCode", "GAMMA", "TextBoxQty", "7")
+            Apply(lobj_panel, "ButtonSave", "TextBoxCode", "GAMMA", "TextBoxQty", "7.5")
             WaitFor(Function() lobj_bar.scroller.tickers("GAMMA") IsNot Nothing AndAlso lobj_bar.scroller.tickers("GAMMA").value = 10)
         Finally
             CloseBar(lobj_bar)
         End Try
         lobj_bar = StartBar(False)
         Try
-            OnUI(Sub() Assert.Equal(7.0, lobj_bar.scroller.tickers("GAMMA").qty))
+            OnUI(Sub() Assert.Equal(7.5, lobj_bar.scroller.tickers("GAMMA").qty))
         Finally
             CloseBar(lobj_bar)
         End Try

@@ -88,6 +88,20 @@ Public Class QuoteTests
                  End Sub)
         Finally
             CloseBar(lobj_bar)
+        End Try
+        ' With two values kept, the scale follows the values held: once 24 has left, the flat
+        ' series of 23 is drawn at mid-height.
+        ResetSettings(Function(x) x.Replace("<datas>", "<miniGraph max_count=""2"" /><datas>"))
+        lobj_bar = StartBar()
+        Try
+            SelectMessage(lobj_bar, "Alpha")
+            ClickMenu(lobj_bar, "Voir la courbe")
+            Dim lobj_graph As Form = OnUI(Function() Application.OpenForms.Cast(Of Form)().First(Function(f) f.GetType().Name = "miniGraphForm"))
+            SetQuote("ALPHA", "ALPHA;23.00;+3.50")
+            WaitFor(Function() CType(lobj_bar.scroller.tickers("ALPHA").additionalData("miniGraph"), Queue).ToArray().All(Function(v) CDbl(v) = 23) AndAlso
+                        CType(CallByName(lobj_graph, "pixels", CallType.Get), Point()).All(Function(p) p.Y = Convert.ToInt32(lobj_graph.Controls("PictureBoxCurve").Height / 2)))
+        Finally
+            CloseBar(lobj_bar)
             SetQuote("ALPHA", "ALPHA;21.50;+1.25")
         End Try
     End Sub
@@ -120,6 +134,15 @@ Public Class QuoteTests
                      End Sub)
             Next
             Assert.Contains("brokerpricetype=""2""", File.ReadAllText(Path.Combine(Folder, "boursiScroller.xml")))
+            OnUI(Sub() Assert.Equal("2", CType(lobj_bar.scroller.plugins("myRealGain"), boursiScrollerPlugin)("brokerpricetype")))
+        Finally
+            CloseBar(lobj_bar)
+        End Try
+        ' With a decimal comma, the default fee still reads as 5.
+        ResetSettings(Function(x) x.Replace("cultureinfo=""en-US""", "cultureinfo=""fr-FR"""))
+        lobj_bar = StartBar(False)
+        Try
+            OnUI(Sub() Assert.Equal(5.0, CDbl(CallByName(lobj_bar.scroller.plugins("myRealGain"), "brokerPrice", CallType.Get))))
         Finally
             CloseBar(lobj_bar)
         End Try

@@ -27,6 +27,22 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub ASettingsFileThatFailsToLoadShowsItsErrorInTheBarWithQuit()
+        ResetSettings(Function(x) x.Replace(" cultureinfo=""en-US""", ""))
+        Dim lobj_bar = StartBar(False)
+        Try
+            OnUI(Sub()
+                     Assert.True(lobj_bar.scroller.hasError)
+                     Assert.Equal(24, lobj_bar.height)
+                 End Sub)
+            WaitFor(Function() lobj_bar.Left = 0)
+            ClickMenu(lobj_bar, constants.MENU_QUIT)
+        Finally
+            CloseBar(lobj_bar)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ASecondCopyStacksBelowOnTheNextFileAndAThirdFindsNone()
         ResetSettings()
         File.Copy(Path.Combine(Folder, "boursiScroller.xml"), Path.Combine(Folder, "second.xml"), True)

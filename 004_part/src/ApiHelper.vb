@@ -29,7 +29,7 @@ Friend Class ApiHelper
 
     Friend Declare Function AllocateAndInitializeSid Lib "advapi32.dll" (ByRef pIdentifierAuthority As SID_IDENTIFIER_AUTHORITY, ByVal nSubAuthorityCount As Byte, ByVal nSubAuthority0 As Integer, ByVal nSubAuthority1 As Integer, ByVal nSubAuthority2 As Integer, ByVal nSubAuthority3 As Integer, ByVal nSubAuthority4 As Integer, ByVal nSubAuthority5 As Integer, ByVal nSubAuthority6 As Integer, ByVal nSubAuthority7 As Integer, ByRef lpPSid As IntPtr) As Integer
 
-    Friend Declare Function GetLengthSid Lib "advapi32.dll" (ByRef pSid As IntPtr) As Integer
+    Friend Declare Function GetLengthSid Lib "advapi32.dll" (ByVal pSid As IntPtr) As Integer
 
     Friend Declare Function IsValidSid Lib "advapi32.dll" (ByVal pSid As IntPtr) As Integer
 
@@ -41,9 +41,9 @@ Friend Class ApiHelper
 
     Friend Declare Function CreateMutex Lib "kernel32" Alias "CreateMutexA" (ByRef lpMutexAttributes As SECURITY_ATTRIBUTES, ByVal bInitialOwner As Integer, ByVal lpName As String) As Integer
 
-    Friend Declare Sub FreeSid Lib "advapi32.dll" (ByRef pSid As IntPtr)
+    Friend Declare Sub FreeSid Lib "advapi32.dll" (ByVal pSid As IntPtr)
 
-    Friend Declare Function GetSidIdentifierAuthority Lib "advapi32.dll" (ByRef pSid As IntPtr) As IntPtr
+    Friend Declare Function GetSidIdentifierAuthority Lib "advapi32.dll" (ByVal pSid As IntPtr) As IntPtr
 
     Friend Declare Function ReleaseMutex Lib "kernel32" (ByVal hMutex As Integer) As Integer
 
@@ -71,12 +71,11 @@ Friend Class ApiHelper
     Private Shared Function FormatMessage(ByVal dwFlags As Integer, ByVal lpSource As IntPtr, ByVal dwMessageId As Integer, ByVal dwLanguageId As Integer, ByVal lpBuffer As StringBuilder, ByVal nSize As Integer, ByVal Arguments As IntPtr) As Integer
     End Function
 
-    ' Returns the address of a pinned copy of the object
-    Friend Shared Function VarPtr(ByVal o As Object) As Integer
-        Dim lcHandle As GCHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
-        Dim lcAddress As Integer = lcHandle.AddrOfPinnedObject().ToInt32()
-        lcHandle.Free()
-        Return lcAddress
+    ' Returns the address of a pinned copy of the object. The copy stays pinned until the caller
+    ' frees lcHandle, once the native call that reads it has returned.
+    Friend Shared Function VarPtr(ByVal o As Object, ByRef lcHandle As GCHandle) As IntPtr
+        lcHandle = GCHandle.Alloc(o, GCHandleType.Pinned)
+        Return lcHandle.AddrOfPinnedObject()
     End Function
 
     ' Returns the system message of a Win32 error code
@@ -115,7 +114,7 @@ Friend Class ApiHelper
 
     Friend Structure SECURITY_ATTRIBUTES
         Friend nLength As Integer
-        Friend lpSecurityDescriptor As Integer
+        Friend lpSecurityDescriptor As IntPtr
         Friend bInheritHandle As Integer
     End Structure
 

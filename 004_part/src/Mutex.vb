@@ -58,11 +58,13 @@ Friend NotInheritable Class Mutex
         ' nLength must hold the structure size before CreateMutex reads it.
         sa.nLength = Marshal.SizeOf(sa)
         sa.bInheritHandle = 0
-        sa.lpSecurityDescriptor = ApiHelper.VarPtr(sd)
+        Dim lcHandle As GCHandle
+        sa.lpSecurityDescriptor = ApiHelper.VarPtr(sd, lcHandle)
 
         ' With initial owner 0, creating the mutex takes no ownership; Wait takes it afterwards.
         ' If a mutex of that name already exists, it is opened instead.
         mMutex = ApiHelper.CreateMutex(sa, 0, mName)
+        lcHandle.Free()
 
         If mMutex = 0 Then
             Throw New Exception("CreateMutex failed: " & Marshal.GetLastWin32Error().ToString())
@@ -100,6 +102,8 @@ Friend NotInheritable Class Mutex
             If ApiHelper.ReleaseMutex(mMutex) = 0 Then
                 Throw New Exception("ReleaseMutex failed: " & Marshal.GetLastWin32Error().ToString())
             End If
+            ' The handle is closed here, since Dispose skips a zeroed handle.
+            ApiHelper.CloseHandle(New System.IntPtr(mMutex))
             mMutex = 0
 
         End If

@@ -30,7 +30,7 @@ Public MustInherit Class boursiScrollerPlugin
     ''' </summary>
     Default Public Property specificString(ByVal astr_string As String) As String
         Get
-            Return scroller.xml.readString(astr_string, Nothing)
+            Return scroller.xml("//" & Me.GetType().Name, astr_string, Nothing)
         End Get
         Set(ByVal Value As String)
             scroller.xml("//" & Me.GetType().Name, astr_string, Nothing) = Value

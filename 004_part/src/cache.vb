@@ -87,7 +87,7 @@ Public NotInheritable Class Cache
             With lcSecurityAttrs
                 .nLength = Marshal.SizeOf(lcSecurityAttrs)
                 .bInheritHandle = 0
-                .lpSecurityDescriptor = 0
+                .lpSecurityDescriptor = IntPtr.Zero
             End With
 
             ' Create a MMF with the default access rights of the current

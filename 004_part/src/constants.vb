@@ -104,7 +104,7 @@ Public Class constants
     ''' this line, or the title is built without a version.
     ''' </summary>
     Public Shared CORE_TITLE As String = "Boursi Scroller " & CORE_VERSION
-    Public Shared CRLF As String = Convert.ToChar(10) & Convert.ToChar(13)
+    Public Shared CRLF As String = Convert.ToChar(13) & Convert.ToChar(10)
     Public Shared HOST As String = "http://www.scroller-updates.example/"
     ''' <summary>
     ''' Computed once when the type initializes; reassigning HOST later does not change UPDATE_URL.

@@ -86,12 +86,14 @@ Public Class fnc
             Dim objFonts As Stream = System.Reflection.Assembly.GetExecutingAssembly().GetManifestResourceStream(FontResource(intCount))
             Dim objByte(CInt(objFonts.Length)) As Byte
             objFonts.Read(objByte, 0, CInt(objFonts.Length))
+            objFonts.Close()
             Dim ptrFonts As IntPtr = Marshal.AllocHGlobal(Marshal.SizeOf(GetType(Byte)) * objByte.Length)
             Marshal.Copy(objByte, 0, ptrFonts, objByte.Length)
             pfcFonts.AddMemoryFont(ptrFonts, objByte.Length)
             Dim lngFont As Integer = 1
             win32.AddFontMemResourceEx(ptrFonts, objByte.Length, 0, lngFont)
-            Marshal.FreeHGlobal(ptrFonts)
+            ' The collection reads its fonts from this memory for as long as it is used, so the
+            ' memory is not freed here.
 
         Next
 
@@ -126,6 +128,8 @@ Public Class fnc
                 If CBool(objMO("IPEnabled")) = True Then _
                 lcs_macAddress = objMO("MacAddress").ToString()
             Next objMO
+            objMOC.Dispose()
+            mc.Dispose()
 
    
         Catch

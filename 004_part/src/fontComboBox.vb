@@ -71,6 +71,8 @@ Public Class fontComboBox
             ' so far.
             maxWid = Math.Max(maxWid, wid)
             e.ItemHeight = Math.Min(e.ItemHeight, 20)
+            gr.Dispose()
+            If e.Index <> 0 Then tFont.Dispose()
 
         End If
         MyBase.OnMeasureItem(e)
@@ -92,18 +94,20 @@ Public Class fontComboBox
             End If
 
             If (CInt(e.State) And CInt(DrawItemState.Focus)) = 0 Then
-                e.Graphics.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
-                e.Graphics.DrawString(tFontName, thisFont, New SolidBrush(SystemColors.WindowText), e.Bounds.X * 2, e.Bounds.Y)
+                e.Graphics.FillRectangle(SystemBrushes.Window, e.Bounds)
+                e.Graphics.DrawString(tFontName, thisFont, SystemBrushes.WindowText, e.Bounds.X * 2, e.Bounds.Y)
             Else
-                e.Graphics.FillRectangle(New SolidBrush(SystemColors.Highlight), e.Bounds)
-                e.Graphics.DrawString(tFontName, thisFont, New SolidBrush(SystemColors.HighlightText), e.Bounds.X * 2, e.Bounds.Y)
+                e.Graphics.FillRectangle(SystemBrushes.Highlight, e.Bounds)
+                e.Graphics.DrawString(tFontName, thisFont, SystemBrushes.HighlightText, e.Bounds.X * 2, e.Bounds.Y)
             End If
+            If (e.Index <> 0) Then thisFont.Dispose()
         End If
         MyBase.OnDrawItem(e)
     End Sub
 
     Protected Overrides Sub OnDropDown(ByVal e As System.EventArgs)
         DropDownWidth = maxWid + 30
+        MyBase.OnDropDown(e)
     End Sub
 
 End Class

@@ -33,7 +33,7 @@ Public Class scrollerForm
     Private mobj_timerPaint As System.Windows.Forms.Timer
     Private mobj_notifyIconScroller As NotifyIcon
     Private mobj_menuItemQuit As New MenuItem
-    Private mobj_menuItemOnTop As MenuItem
+    Private mobj_menuItemOnTop As New MenuItem
     Private mobj_menuItemLockSpeed As MenuItem
     Private mobj_menuItemLockFontSize As MenuItem
     Private mobj_menuItemAutoMove As MenuItem
@@ -292,7 +292,9 @@ Public Class scrollerForm
             mobj_menuItemQuit = New MenuItem(constants.MENU_QUIT, AddressOf MenuItemQuit_Click)
             mobj_menuItemQuit.DefaultItem = True
 
-            If Not Me.scroller.xml.xmlFile Is Nothing Then
+            ' Save is the last item made. A settings file that failed to load before it gets the
+            ' bar with only Quit, as no file does.
+            If Not mobj_menuItemSave Is Nothing Then
                 mobj_menuItemLockSpeed.Checked = Me.scroller.speedLocked
                 mobj_menuItemLockFontSize.Checked = Me.scroller.fontSizeLocked
                 mobj_menuItemAutoMove.Checked = Me.scroller.autoMove
@@ -399,7 +401,7 @@ Public Class scrollerForm
         If e.Button = MouseButtons.Left Then
             Me.visible = True
         Else
-            If Not Me.scroller.xml.xmlFile Is Nothing Then
+            If Not mobj_menuItemDeleteMessage Is Nothing Then
                 mobj_menuItemDeleteMessage.Visible = False
 
                 ' True is passed from the tray icon and False from the bar. Delete is hidden here
@@ -430,7 +432,7 @@ Public Class scrollerForm
     Private Sub main_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MyBase.MouseDown
         Try
             If e.Button = MouseButtons.Right Then
-                If Not Me.scroller.xml.xmlFile Is Nothing Then
+                If Not mobj_menuItemDeleteMessage Is Nothing Then
                     Me.scroller.raisePopupMenu(False)
 
                     ' Delete is offered only for selected messages that are not scrollTicker

@@ -115,6 +115,8 @@ Public Class scrollMessage
         Set(ByVal value As String)
             ' An empty name falls back to the scroller's default font. Either way the size comes
             ' from the scroller.
+            ' A font of its own is disposed when replaced; the scroller's default font is shared.
+            If (mstr_fontName <> "" AndAlso mobj_font IsNot Nothing) Then mobj_font.Dispose()
             If (value.Length > 0) Then
                 mstr_fontName = value
                 mobj_font = New Font(value, scroll.fontSize, FontStyle.Regular, GraphicsUnit.Point)
@@ -164,6 +166,7 @@ Public Class scrollMessage
         Me.name = astr_name
     End Sub
     Public Sub Dispose() Implements System.IDisposable.Dispose
+        If (mstr_fontName <> "" AndAlso mobj_font IsNot Nothing) Then mobj_font.Dispose()
         mobj_scroll = Nothing
     End Sub
     Public Sub reloadFont()
@@ -174,8 +177,10 @@ Public Class scrollMessage
     End Sub
     Public Sub drawSelectBorder(ByVal aobj_graphics As Graphics, ByVal adbl_x As Single)
         ' redall acolorNeutral al element que es seleccionat
-        aobj_graphics.DrawLine(New Pen(scroll.colorNeutral(False)), adbl_x - (scroll.interSpace / 2), 0, adbl_x + Me.width - (scroll.interSpace / 2), 0)
-        aobj_graphics.DrawLine(New Pen(scroll.colorNeutral(False)), adbl_x - (scroll.interSpace / 2), scroll.form.height - 1, adbl_x + Me.width - (scroll.interSpace / 2), scroll.form.height - 1)
+        Using lobj_pen As New Pen(scroll.colorNeutral(False))
+            aobj_graphics.DrawLine(lobj_pen, adbl_x - (scroll.interSpace / 2), 0, adbl_x + Me.width - (scroll.interSpace / 2), 0)
+            aobj_graphics.DrawLine(lobj_pen, adbl_x - (scroll.interSpace / 2), scroll.form.height - 1, adbl_x + Me.width - (scroll.interSpace / 2), scroll.form.height - 1)
+        End Using
     End Sub
     Public Sub draw(ByVal aobj_graphics As Graphics, ByVal adbl_x As Single, Optional ByVal abln_selected As Boolean = False)
         '#
@@ -198,15 +203,21 @@ Public Class scrollMessage
             '#
             ' ens serveix per canviar el fons quan es crea un missatge Hi ha alguna cosa desapareguda en les pantalles
             If (mbln_mustBeFlashed) Then
-                aobj_graphics.FillRectangle(New SolidBrush(scroll.colorNeutral(True)), adbl_x - (scroll.interSpace / 2), 0, Me.width, scroll.form.height)
+                Using lobj_brush As New SolidBrush(scroll.colorNeutral(True))
+                    aobj_graphics.FillRectangle(lobj_brush, adbl_x - (scroll.interSpace / 2), 0, Me.width, scroll.form.height)
+                End Using
             End If
             '#
             ' dibuixem el missatge
-            aobj_graphics.DrawString(Me.name, Me.font, New SolidBrush(Me.color), adbl_x, 2)
+            Using lobj_brush As New SolidBrush(Me.color)
+                aobj_graphics.DrawString(Me.name, Me.font, lobj_brush, adbl_x, 2)
+            End Using
             adbl_x += Me.width
             ' dibuixem una linea
             Dim ldbl_lineX As Single = adbl_x - (scroll.interSpace / 2)
-            aobj_graphics.DrawLine(New Pen(scroll.colorNeutral(False), 2), ldbl_lineX, 0, ldbl_lineX, scroll.form.height)
+            Using lobj_pen As New Pen(scroll.colorNeutral(False), 2)
+                aobj_graphics.DrawLine(lobj_pen, ldbl_lineX, 0, ldbl_lineX, scroll.form.height)
+            End Using
         End If
     End Sub
     Public Sub update()

@@ -351,8 +351,8 @@ Public Class scrollTicker
         ' assignacio dels valors amb valors de l'xml
         Me.code = scroll.xml.readNodeAttribute(Me.linkedNode, "code", "")
         Me.myValue = Double.Parse(scroll.xml.readNodeAttribute(Me.linkedNode, "value", "0"))
-        ' Parsed with Integer.Parse, so the stored quantity has to be a whole number.
-        Me.qty = Integer.Parse(scroll.xml.readNodeAttribute(Me.linkedNode, "qty", "0"))
+        ' Parsed as a Double, as qty stores it, so a fractional quantity loads again.
+        Me.qty = Double.Parse(scroll.xml.readNodeAttribute(Me.linkedNode, "qty", "0"))
         Me.currency = scroll.xml.readNodeAttribute(Me.linkedNode, "currency", "")
         Me.type = scroll.xml.readNodeAttribute(Me.linkedNode, "type", "action")
         mdbl_variation = 0 ' s'actualitzara mes tard
@@ -377,8 +377,11 @@ Public Class scrollTicker
         ReDim marr_captionWidths(Me.maskCount)
     End Sub
     Public Sub Dispose()
-        ' Removing the ticker also removes its stored settings from the XML.
+        ' Removing the ticker also removes its stored settings from the XML, and its show entry.
         scroll.xml.deleteDataNode(Me.linkedNode)
+        If (mobj_menu IsNot Nothing) Then
+            scroll.form.removeDisabledValueMenu(mobj_menu)
+        End If
         mobj_captions = Nothing
         MyBase.Dispose()
     End Sub
@@ -402,12 +405,14 @@ Public Class scrollTicker
                 scroll.focusedMessage = Nothing
             End If
             If (mbln_mustBeFlashed) Then
-                aobj_graphics.FillRectangle(New SolidBrush(scroll.colorNeutral(True)), adbl_x - (scroll.interSpace / 2), 0, Me.width, scroll.form.height)
+                Using lobj_brush As New SolidBrush(scroll.colorNeutral(True))
+                    aobj_graphics.FillRectangle(lobj_brush, adbl_x - (scroll.interSpace / 2), 0, Me.width, scroll.form.height)
+                End Using
             End If
             If (scroll.showVariationImages.Length > 0) Then
                 Try
                     ' The image follows the sign of the pattern named by showVariationImages. A
-                    ' value that does not convert skips the image and its advance.
+                    ' value that does not convert skips the image but keeps its space, as width does.
                     Dim ldbl_value As Double = Convert.ToDouble(mobj_patterns(scroll.showVariationImages))
                     If (ldbl_value = 0) Then
                         aobj_graphics.DrawImage(constants.STABLE_IMG, New Rectangle(Convert.ToInt32(adbl_x), 0, scroll.form.height, scroll.form.height))
@@ -416,17 +421,21 @@ Public Class scrollTicker
                     ElseIf (ldbl_value < 0) Then
                         aobj_graphics.DrawImage(constants.DOWN_IMG, New Rectangle(Convert.ToInt32(adbl_x), 0, scroll.form.height, scroll.form.height))
                     End If
-                    adbl_x += scroll.form.height + scroll.fontSize
                 Catch
                 End Try
+                adbl_x += scroll.form.height + scroll.fontSize
             End If
             For lint_index As Integer = 0 To Me.maskCount - 1
-                aobj_graphics.DrawString(Me.caption(lint_index), Me.font, New SolidBrush(Me.color(lint_index)), adbl_x, 2)
+                Using lobj_brush As New SolidBrush(Me.color(lint_index))
+                    aobj_graphics.DrawString(Me.caption(lint_index), Me.font, lobj_brush, adbl_x, 2)
+                End Using
                 adbl_x += Me.textWidth(lint_index)
             Next
             ' The separator sits half an inter space to the right of the last caption.
             Dim ldbl_lineX As Single = adbl_x + (scroll.interSpace / 2)
-            aobj_graphics.DrawLine(New Pen(scroll.colorNeutral(False), 2), ldbl_lineX, 0, ldbl_lineX, scroll.form.height)
+            Using lobj_pen As New Pen(scroll.colorNeutral(False), 2)
+                aobj_graphics.DrawLine(lobj_pen, ldbl_lineX, 0, ldbl_lineX, scroll.form.height)
+            End Using
             If (abln_selected) Then
                 ' The border starts at the x from before the image and captions moved it.
                 Me.drawSelectBorder(aobj_graphics, ldbl_x)

@@ -564,7 +564,8 @@ Public Class scroller
   Private Sub _readDigitalFont(ByRef aobj_font As Font, ByVal aint_fontSize As Integer)
     Dim lobj_fntArray As String()
     lobj_fntArray = New String() {"digital_dream.ttf"}
-    mobj_fntFC = fnc.getFont(lobj_fntArray)
+    ' The collection, and the memory it reads, is loaded once; a new size only makes a new Font.
+    If mobj_fntFC Is Nothing Then mobj_fntFC = fnc.getFont(lobj_fntArray)
     ' The font family comes from the first entry of the private collection, so getFont must return
     ' at least one family. It is taken by name: Mono's libgdiplus draws a private collection's
     ' family as boxes, and the name also finds the copy that AddFontMemResourceEx registered.
@@ -806,9 +807,9 @@ Public Class scroller
   ''' <summary>the scroller offset can be moved thanks to the mousewheel</summary>
   Public Sub move(ByVal adbl_xDelta As Single, Optional ByVal abln_changeSpeed As Boolean = False)
     mdbl_X += adbl_xDelta
-    ' to change the speed value, the scroller must be called with the "abln_changeSpeed" 
-    ' boolean param setted to "True" value; otherwise, the scroller "positon" value will be changed
-    If abln_changeSpeed Then mdbl_X += adbl_xDelta : speed = adbl_xDelta / 8
+    ' the "positon" value always moves by the delta; to change the speed value as well, the
+    ' scroller must be called with the "abln_changeSpeed" boolean param setted to "True" value
+    If abln_changeSpeed Then speed = adbl_xDelta / 8
   End Sub
 
   Public Sub changeFontSize(ByVal adbl_xDelta As Single)
@@ -852,9 +853,11 @@ Public Class scroller
       ' mdbl_x values ranges between 0 and width
       If hasError Then
         ' only error condition
-        mobj_buffer.DrawString( _
-         errorMessage, defaultTextFont, _
-         New SolidBrush(colorAlert(False)), mdbl_X, 5)
+        Using lobj_brush As New SolidBrush(colorAlert(False))
+          mobj_buffer.DrawString( _
+           errorMessage, defaultTextFont, _
+           lobj_brush, mdbl_X, 5)
+        End Using
         ' In error mode the wrap uses the form width instead, so the error text leaves on one side
         ' and comes back from the other edge of the form.
         If mdbl_X < -width Then mdbl_X = form.Width
@@ -981,12 +984,13 @@ Public Class scroller
         If TypeOf lobj_message Is scrollTicker Then _
         DirectCast(lobj_message, scrollTicker).syndicate()
       Next
+      ' A full round of downloads clears the error, and draw goes back to normal messages. It is
+      ' cleared before the update, so an error that the update sets stays shown.
+      mbln_error = False
       ' Updates run only after every ticker has downloaded, so the totals cover the new values
       ' together.
       updateAllMessages()
       mustBeReloaded = True
-      ' A full successful round clears the error, and draw goes back to normal messages.
-      mbln_error = False
     Catch ex As InvalidOperationException
       ' the collection has been modified during the download phase
     Catch e As Exception
@@ -1009,9 +1013,12 @@ Public Class scroller
       lobj_webRequest = getWebRequest(astr_url, astr_userName, astr_password)
       If lobj_webRequest IsNot Nothing Then
         lobj_Response = lobj_webRequest.GetResponse
-        ' Encoding.Default is the system's ANSI code page, not UTF-8.
-        lobj_myStreamReader = New System.IO.StreamReader(lobj_Response.GetResponseStream, System.Text.Encoding.Default)
-        readWebValue = lobj_myStreamReader.ReadToEnd
+        ' Closing the response, whatever happens, closes its stream and frees the connection.
+        Using lobj_Response
+          ' Encoding.Default is the system's ANSI code page, not UTF-8.
+          lobj_myStreamReader = New System.IO.StreamReader(lobj_Response.GetResponseStream, System.Text.Encoding.Default)
+          readWebValue = lobj_myStreamReader.ReadToEnd
+        End Using
         ' Handlers receive the page by reference and may rewrite it before it is returned.
         RaiseEvent httpHtmlResponse(lobj_webRequest, readWebValue)
       End If

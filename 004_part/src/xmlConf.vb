@@ -90,8 +90,8 @@ Public Class xmlConf
             ' Only the very first child node is compared, so the root element must come first in
             ' the file.
             If objNew_xml.FirstChild.Name.Equals("boursiscroller") Then
-                ' Only the file name is kept. It is the cache key that claims the file and the
-                ' path that save writes to, resolved against the current directory.
+                ' Only the file name is kept. It is the cache key that claims the file, and save
+                ' writes to it in the application folder, where seekFile found it.
                 mstr_xmlFile = Path.GetFileName(value)
                 mobj_xml = objNew_xml
             Else
@@ -326,8 +326,8 @@ Public Class xmlConf
             Dim new_attribute As XmlAttribute
 
             new_attribute = mobj_xml.CreateAttribute(astr_attribute)
-            ' The default is stored HTML-encoded. For example, "a&b" is read back as "a&amp;b".
-            new_attribute.Value = HttpUtility.HtmlEncode(astr_defaultValue)
+            ' The default is stored as it is; the XML writer escapes it when the file is saved.
+            new_attribute.Value = astr_defaultValue
             objNode.Attributes.Append(new_attribute)
 
         End If
@@ -355,7 +355,7 @@ Public Class xmlConf
             Dim new_attribute As XmlAttribute
 
             new_attribute = mobj_xml.CreateAttribute(astr_attribute)
-            new_attribute.Value = HttpUtility.HtmlEncode(astr_defaultValue)
+            new_attribute.Value = astr_defaultValue
             aobj_node.Attributes.Append(new_attribute)
 
         End If
@@ -365,7 +365,7 @@ Public Class xmlConf
     End Function
 
     Public Sub save()
-        mobj_xml.Save(mstr_xmlFile)
+        mobj_xml.Save(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, mstr_xmlFile))
         mobj_owner.form.saveIsAllowed = False
     End Sub
 

@@ -64,8 +64,8 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
     End Sub
 
     ''' <summary>
-    ''' Values are applied one by one, so if the low value fails to parse, the new high value has
-    ''' already been applied. Returns False on failure and shows the error message.
+    ''' Both values are parsed before any is applied, so one that fails to parse changes nothing.
+    ''' Returns False on failure and shows the error message.
     ''' </summary>
     Private Function save() As Boolean
 
@@ -74,8 +74,9 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
         Try
 
             Dim lobj_data As tickerAlert = CType(Me.mobj_selectedMessage.additionalData("alert_data"), tickerAlert)
+            Dim ldbl_downAlert As Double = Double.Parse(TextBoxDown.Text)
             lobj_data.upAlert = Double.Parse(TextBoxUp.Text)
-            lobj_data.downAlert = Double.Parse(TextBoxDown.Text)
+            lobj_data.downAlert = ldbl_downAlert
             lobj_data.downAlertOk = CheckBoxAlertDown.Checked
             lobj_data.upAlertOk = CheckBoxAlertUp.Checked
             lobj_data.popupAlertOk = CheckBoxAlertPopup.Checked

@@ -41,14 +41,13 @@ Public Class dataEdit
     ''' "new" submenu has been pressed. Create new ticker
     ''' </summary>
     Private Sub MenuItemNew_Click(ByVal sender As Object, ByVal e As EventArgs)
-        ' Any error while preparing the ticker or opening the form is ignored, and the user sees
-        ' nothing.
+        ' An error while preparing the ticker or opening the form is shown in the alert window.
         Try
             Me.scroller.prepareTicker()
             ' Only reached if prepareTicker did not throw.
             mobj_menuItemDataEdit.PerformClick()
         Catch ex As Exception
-            'nevermind
+            Me.scroller.form.alert = ex.Message
         End Try
 
     End Sub

@@ -58,8 +58,8 @@ Public Class miniGraph
                         DirectCast(lobj_message.additionalData("miniGraph"), Queue).Enqueue(lobj_message.value)
                     End If
                     Dim q As Queue = DirectCast(lobj_message.additionalData("miniGraph"), Queue)
-                    ' Dropping the oldest value before enqueuing bounds the queue length.
-                    If q.Count > COUNT Then
+                    ' Dropping the oldest value before enqueuing bounds the queue length to COUNT.
+                    If q.Count >= COUNT Then
                         q.Dequeue()
                     End If
                     q.Enqueue(lobj_message.value)
@@ -75,8 +75,8 @@ Public Class miniGraph
     End Sub
 
     Public Sub onPopupMenu(ByVal abln_trayIcon As Boolean) Handles scroller.menuPopup
-        ' The item shows only in the message context menu, never in the tray icon menu.
-        If Not Me.scroller.selectedMessage Is Nothing And Not abln_trayIcon Then
+        ' The item shows only for a ticker in the message context menu, never in the tray icon menu.
+        If TypeOf Me.scroller.selectedMessage Is scrollTicker And Not abln_trayIcon Then
             Me.mobj_menuItemMiniGraph.Visible = True
             mobj_menuItemMiniGraph.Text = String.Format(MENU_MINIGRAPH, COUNT, Me.scroller.selectedMessage.name)
         Else

@@ -63,6 +63,10 @@ Public Class miniGraphForm
                 Dim loop1 As Integer = 0
                 Dim ldbl_value As Double
                 Dim li As Integer
+                ' The extremes are those of the values held now, so one that left the queue no
+                ' longer scales the curve.
+                mdbl_max = Convert.ToDouble(larr_messages(0))
+                mdbl_min = mdbl_max
                 For loop1 = 0 To larr_messages.Length - 1
                     ldbl_value = Convert.ToDouble(larr_messages(loop1))
                     If ldbl_value > mdbl_max Then mdbl_max = ldbl_value
@@ -116,10 +120,12 @@ Public Class miniGraphForm
                     .DrawLine(lpen, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), 0, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), Convert.ToInt32(PictureBoxCurve.Height))
                 Next
                 .DrawCurve(lpen, Me.pixels)
-                .DrawCurve(New Pen(Color.Blue, 2), Me.pixels, 0.5F)
-                .DrawRectangles(New Pen(Color.Black, 2), Me.rectangles)
-                .DrawString(mdbl_max.ToString() & " " & mobj_ticker.currency, Me.Font, New SolidBrush(Color.Red), PictureBoxCurve.Width - 50, 10)
-                .DrawString(mdbl_min.ToString() & " " & mobj_ticker.currency, Me.Font, New SolidBrush(Color.Red), PictureBoxCurve.Width - 50, PictureBoxCurve.Height - 30)
+                Using lobj_curvePen As New Pen(Color.Blue, 2), lobj_markPen As New Pen(Color.Black, 2)
+                    .DrawCurve(lobj_curvePen, Me.pixels, 0.5F)
+                    .DrawRectangles(lobj_markPen, Me.rectangles)
+                End Using
+                .DrawString(mdbl_max.ToString() & " " & mobj_ticker.currency, Me.Font, Brushes.Red, PictureBoxCurve.Width - 50, 10)
+                .DrawString(mdbl_min.ToString() & " " & mobj_ticker.currency, Me.Font, Brushes.Red, PictureBoxCurve.Width - 50, PictureBoxCurve.Height - 30)
             End With
             lpen.Dispose()
         Finally

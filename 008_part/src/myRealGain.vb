@@ -87,7 +87,8 @@ Public Class myRealGain
         MyBase.New(aobj_scroller)
         initSpecificString("menu_realgain", MENU_REALGAIN)
         mint_brokerPriceType = Convert.ToInt32(initSpecificString("brokerpricetype", "0"))
-        mdbl_brokerPrice = Convert.ToDouble(initSpecificString("brokerprice", "5.00"))
+        ' The default is written in the current culture, as the setters write the values.
+        mdbl_brokerPrice = Convert.ToDouble(initSpecificString("brokerprice", String.Format("{0:0.00}", 5)))
         mdbl_brokerPercentage = Convert.ToDouble(initSpecificString("brokerpercentage", "0"))
         mdbl_brokerThreshold = Convert.ToDouble(initSpecificString("brokerthreshold", "0"))
         mdbl_brokerMinimum = Convert.ToDouble(initSpecificString("brokerminimum", "0"))

@@ -53,11 +53,13 @@ Public Class myRealGainForm
 
     Private Sub ButtonSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonSave.Click
         Try
+            ' Every field is read before any is set, so a value that does not convert changes nothing.
+            Dim ldbl_values() As Double = {Convert.ToDouble(Me.TextBoxPrice.Text), Convert.ToDouble(Me.TextBoxThreshold.Text), Convert.ToDouble(Me.TextBoxPercentage.Text), Convert.ToDouble(Me.TextBoxMinimum.Text)}
             Me.mobj_myRealGain.impactedPattern = Me.TextBoxPattern.Text
-            Me.mobj_myRealGain.brokerPrice = Convert.ToDouble(Me.TextBoxPrice.Text)
-            Me.mobj_myRealGain.brokerThreshold = Convert.ToDouble(Me.TextBoxThreshold.Text)
-            Me.mobj_myRealGain.brokerPercentage = Convert.ToDouble(Me.TextBoxPercentage.Text)
-            Me.mobj_myRealGain.brokerMinimum = Convert.ToDouble(Me.TextBoxMinimum.Text)
+            Me.mobj_myRealGain.brokerPrice = ldbl_values(0)
+            Me.mobj_myRealGain.brokerThreshold = ldbl_values(1)
+            Me.mobj_myRealGain.brokerPercentage = ldbl_values(2)
+            Me.mobj_myRealGain.brokerMinimum = ldbl_values(3)
             ' If no button is checked, brokerPriceType keeps its previous value.
             If (Me.RadioButtonSimplePrice.Checked) Then
                 Me.mobj_myRealGain.brokerPriceType = 0
