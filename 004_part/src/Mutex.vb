@@ -38,9 +38,9 @@ Friend NotInheritable Class Mutex
 
         Dim saNullSecurityAttributes As IntPtr = IntPtr.Zero
 
-        ' Revision 1 is the only revision InitializeSecurityDescriptor accepts. A zero result
+        ' The revision is the only one InitializeSecurityDescriptor accepts. A zero result
         ' means failure, and the Win32 error text is thrown.
-        result = ApiHelper.InitializeSecurityDescriptor(sd, 1)
+        result = ApiHelper.InitializeSecurityDescriptor(sd, ApiHelper.SECURITY_DESCRIPTOR_REVISION)
         If result = 0 Then
             Throw New Exception("InitializeSecurityDescriptor failed: " & ApiHelper.GetWin32ErrorMessage(Marshal.GetLastWin32Error()))
         End If
@@ -78,15 +78,15 @@ Friend NotInheritable Class Mutex
     Public Sub Wait()
         Create()
 
-        ' -1 waits without limit. 0 means ownership was obtained; 128 means the previous owner
-        ' ended without releasing it.
-        Dim waitResult As Integer = ApiHelper.WaitForSingleObject(mMutex, -1)
+        ' INFINITE waits without limit. WAIT_OBJECT_0 means ownership was obtained; WAIT_ABANDONED
+        ' means the previous owner ended without releasing it.
+        Dim waitResult As Integer = ApiHelper.WaitForSingleObject(mMutex, ApiHelper.INFINITE)
         Select Case waitResult
-            Case 0
+            Case ApiHelper.WAIT_OBJECT_0
 
-            Case 258
+            Case ApiHelper.WAIT_TIMEOUT
                 Throw New Exception("Timed out waiting for mutex-ownership.")
-            Case 128
+            Case ApiHelper.WAIT_ABANDONED
                 Throw New Exception("WAIT_ABANDONED returned by WaitForSingleObject")
             Case Else
                 Throw New Exception("Unexpected result returned by WaitForSingleObject")

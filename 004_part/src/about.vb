@@ -20,7 +20,7 @@ Public Class about
 
     Private Sub about_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.LinkLabelWeb.Text = constants.WEB
-        Me.LabelTitle.Text = "Boursi Scroller 0.325"
+        Me.LabelTitle.Text = constants.TITLE
     End Sub
 
     Private Sub LinkLabelWeb_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelWeb.LinkClicked

@@ -112,7 +112,7 @@ Public NotInheritable Class Cache
             ' Map the file
             located = ApiHelper.MapViewOfFile( _
                 hFileMapping, _
-                983071, _
+                Win32FileMapAccess.FILE_MAP_ALL_ACCESS, _
                 0, _
                 0, _
                 CInt(lcStream.Length) + 4 _
@@ -183,7 +183,7 @@ Public NotInheritable Class Cache
 
             ' Open the file
             hFileMapping = ApiHelper.OpenFileMapping( _
-                4, _
+                Win32FileMapAccess.FILE_MAP_READ, _
                 0, _
                 GetFileMappingName(lcKey) _
                 )
@@ -200,7 +200,7 @@ Public NotInheritable Class Cache
             Try
                 located = ApiHelper.MapViewOfFile( _
                     hFileMapping, _
-                    4, _
+                    Win32FileMapAccess.FILE_MAP_READ, _
                     0, _
                     0, _
                     4 _
@@ -234,7 +234,7 @@ Public NotInheritable Class Cache
 
             ' Retrieve live lcValue
             hFileMapping = ApiHelper.OpenFileMapping( _
-                4, _
+                Win32FileMapAccess.FILE_MAP_READ, _
                 0, _
                 GetFileMappingName(lcKey) _
                 )
@@ -250,7 +250,7 @@ Public NotInheritable Class Cache
                 ' Map the length header and the data behind it
                 located = ApiHelper.MapViewOfFile( _
                     hFileMapping, _
-                    4, _
+                    Win32FileMapAccess.FILE_MAP_READ, _
                     0, _
                     0, _
                     lcLength + 4 _

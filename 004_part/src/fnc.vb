@@ -51,7 +51,7 @@ Public Class fnc
             lcl_form.addControl(aobj_control)
 
 
-            lcl_form.Text = "Boursi Scroller"
+            lcl_form.Text = constants.SIMPLE_TITLE
 
             lcl_form.Show()
             lcl_form = Nothing
@@ -66,7 +66,7 @@ Public Class fnc
             lcl_form.caption = astr_text
 
 
-            lcl_form.Text = "Boursi Scroller"
+            lcl_form.Text = constants.SIMPLE_TITLE
 
             lcl_form.Show()
             lcl_form = Nothing

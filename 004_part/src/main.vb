@@ -627,10 +627,10 @@ Public Class scrollerForm
                         mbln_needToCheckUpdate = False
                         lstr_synValue = Me.scroller.readWebValue(constants.UPDATE_URL, "", "")
                         If lstr_synValue.Length > 0 Then
-                            ' Any non-empty reply other than this exact literal queues an alert,
+                            ' Any non-empty reply other than this exact version queues an alert,
                             ' formatted with the server's message text and the returned value. The
                             ' alert is shown later on the UI thread.
-                            If lstr_synValue <> "0.325" Then
+                            If lstr_synValue <> constants.VERSION Then
                                 Me.alert = String.Format(Me.scroller.readWebValue(constants.UPDATE_URL & "?message", "", ""), lstr_synValue)
                             End If
                             lobj_image = Me.scroller.readWebImage(constants.HOST & constants.SPLASH_SCREEN_FILE, "", "")

@@ -210,7 +210,7 @@ Public Class scrollMessage
             '#
             ' dibuixem el missatge
             Using lobj_brush As New SolidBrush(Me.color)
-                aobj_graphics.DrawString(Me.name, Me.font, lobj_brush, adbl_x, 2)
+                aobj_graphics.DrawString(Me.name, Me.font, lobj_brush, adbl_x, constants.OFFSETY_TEXT)
             End Using
             adbl_x += Me.width
             ' dibuixem una linea

@@ -427,7 +427,7 @@ Public Class scrollTicker
             End If
             For lint_index As Integer = 0 To Me.maskCount - 1
                 Using lobj_brush As New SolidBrush(Me.color(lint_index))
-                    aobj_graphics.DrawString(Me.caption(lint_index), Me.font, lobj_brush, adbl_x, 2)
+                    aobj_graphics.DrawString(Me.caption(lint_index), Me.font, lobj_brush, adbl_x, constants.OFFSETY_TEXT)
                 End Using
                 adbl_x += Me.textWidth(lint_index)
             Next

@@ -89,7 +89,7 @@ Public Class xmlConf
 
             ' Only the very first child node is compared, so the root element must come first in
             ' the file.
-            If objNew_xml.FirstChild.Name.Equals("boursiscroller") Then
+            If objNew_xml.FirstChild.Name.Equals(constants.ROOT_TAG) Then
                 ' Only the file name is kept. It is the cache key that claims the file, and save
                 ' writes to it in the application folder, where seekFile found it.
                 mstr_xmlFile = Path.GetFileName(value)
@@ -294,7 +294,7 @@ Public Class xmlConf
         Dim str_pointNode As String = astr_xpath.Substring(astr_xpath.LastIndexOf("/") + 1)
 
         ' For example, "//x" gives parent "/", which is rewritten to the root element.
-        If str_parentNode = "/" Then str_parentNode = str_parentNode & "boursiscroller"
+        If str_parentNode = "/" Then str_parentNode = str_parentNode & constants.ROOT_TAG
 
         If mobj_xml.SelectSingleNode(astr_xpath) Is Nothing Then
 

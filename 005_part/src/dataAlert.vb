@@ -56,10 +56,9 @@ Public Class dataAlert : Inherits boursiScrollerPlugin
     End Sub
 
     Public Sub linkAlertDataToTicker(ByVal aobj_scrollTicker As scrollTicker)
-        ' Any earlier alert data on the ticker is replaced. The key must match
-        ' tickerAlert.ALERT_DATA and the lookups in dataAlertForm.
-        aobj_scrollTicker.additionalData("alert_data") = New tickerAlert(aobj_scrollTicker)
-        Dim lobj_tickerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData("alert_data"), tickerAlert)
+        ' Any earlier alert data on the ticker is replaced.
+        aobj_scrollTicker.additionalData(tickerAlert.ALERT_DATA) = New tickerAlert(aobj_scrollTicker)
+        Dim lobj_tickerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
         ' Double.Parse uses the current culture, like the ToString that stored the value, and
         ' throws on malformed stored text. A missing value gives 0.
         lobj_tickerAlert.upAlert = Double.Parse(aobj_scrollTicker.xmlValue("upAlert", "0"))
@@ -89,7 +88,7 @@ Public Class dataAlert : Inherits boursiScrollerPlugin
         ' Disabled tickers are not checked, so their armed alerts stay armed.
         If aobj_scrollTicker.disabled Then Exit Sub
         ' This assumes linkAlertDataToTicker has already run for this ticker.
-        Dim lobj_tikerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData("alert_data"), tickerAlert)
+        Dim lobj_tikerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
 
         ' Reaching the threshold exactly fires the alert. The high and low checks are independent,
         ' so one value can fire both.

@@ -43,7 +43,7 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
 
     Private Sub loadData(ByVal aobj_ticker As scrollTicker)
 
-        Dim lobj_data As tickerAlert = CType(aobj_ticker.additionalData("alert_data"), tickerAlert)
+        Dim lobj_data As tickerAlert = CType(aobj_ticker.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
 
         ' Filling the controls fires the change handler, which enables Save, so Save is reset to
         ' disabled afterwards.
@@ -73,7 +73,7 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
 
         Try
 
-            Dim lobj_data As tickerAlert = CType(Me.mobj_selectedMessage.additionalData("alert_data"), tickerAlert)
+            Dim lobj_data As tickerAlert = CType(Me.mobj_selectedMessage.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
             Dim ldbl_downAlert As Double = Double.Parse(TextBoxDown.Text)
             lobj_data.upAlert = Double.Parse(TextBoxUp.Text)
             lobj_data.downAlert = ldbl_downAlert
