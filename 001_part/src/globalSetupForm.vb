@@ -56,7 +56,7 @@ Public Class globalSetupForm
 
     Private Sub TrackBarOpacity_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBarOpacity.Scroll
         ' 75 gives 0.75; the slider minimum of 10 keeps opacity at 0.1 or more.
-        Me.scroller.opacity = CDbl(Me.TrackBarOpacity.Value / 100)
+        Me.scroller.opacity = Me.TrackBarOpacity.Value / 100
         Me.ButtonSave.Enabled = True
     End Sub
 

@@ -170,9 +170,8 @@ Public Class scrollMessage
         mobj_scroll = Nothing
     End Sub
     Public Sub reloadFont()
-        Dim lstr_fontName As String = Me.fontName
         ' Assigning the same name again rebuilds the font at the scroller's current font size.
-        Me.fontName = lstr_fontName
+        Me.fontName = Me.fontName
         Me.mustBeReloaded = True
     End Sub
     Public Sub drawSelectBorder(ByVal aobj_graphics As Graphics, ByVal adbl_x As Single)

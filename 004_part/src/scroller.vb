@@ -889,7 +889,7 @@ Public Class scroller
               Else
                 lobj_ticker.draw(mobj_buffer, ldbl_tmpX, False)
               End If
-              ldbl_X += CType(li_message, scrollTicker).width
+              ldbl_X += lobj_ticker.width
             Else
               Dim lobj_scrollMessage As scrollMessage = DirectCast(li_message, scrollMessage)
               ' otherwise, a Scroller_Message : obj_message will be drawn

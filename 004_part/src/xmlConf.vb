@@ -239,14 +239,14 @@ Public Class xmlConf
             ' The children are copied first and the loop bounds are fixed on entry, so the loop
             ' covers the list as it was even if the callbacks change it. With no children the
             ' array is empty and nothing runs.
-            Dim syndicationDataNodes(CInt(mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1)) As XmlNode
+            Dim syndicationDataNodes(mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1) As XmlNode
             Dim i As Integer
 
-            For i = 0 To CInt(mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1)
+            For i = 0 To mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1
                 syndicationDataNodes(i) = mobj_xml.SelectSingleNode("//datas").ChildNodes(i)
             Next
 
-            For i = 0 To CInt(mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1)
+            For i = 0 To mobj_xml.SelectSingleNode("//datas").ChildNodes.Count - 1
                 Try
                     ' A type that names no known syndication makes the entry a plain message.
                     ' Missing attributes default to font "verdana" and colour "red".

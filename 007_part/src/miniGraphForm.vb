@@ -60,38 +60,36 @@ Public Class miniGraphForm
             If larr_messages.Length > 1 Then
                 ReDim mobj_pixels(larr_messages.Length - 1)
                 ReDim mobj_rects(larr_messages.Length - 1)
-                Dim loop1 As Integer = 0
+                Dim lint_index As Integer = 0
                 Dim ldbl_value As Double
-                Dim li As Integer
                 ' The extremes are those of the values held now, so one that left the queue no
                 ' longer scales the curve.
                 mdbl_max = Convert.ToDouble(larr_messages(0))
                 mdbl_min = mdbl_max
-                For loop1 = 0 To larr_messages.Length - 1
-                    ldbl_value = Convert.ToDouble(larr_messages(loop1))
+                For lint_index = 0 To larr_messages.Length - 1
+                    ldbl_value = Convert.ToDouble(larr_messages(lint_index))
                     If ldbl_value > mdbl_max Then mdbl_max = ldbl_value
                     If ldbl_value < mdbl_min Then mdbl_min = ldbl_value
                 Next
 
-                For loop1 = 0 To larr_messages.Length - 1
+                For lint_index = 0 To larr_messages.Length - 1
                     ' Points are spread evenly across the width: with 200 px and 61 values the
                     ' step is 200/60, so point 30 lands at x = 100.
-                    mobj_pixels(loop1).X = Convert.ToInt32(PictureBoxCurve.Width / Convert.ToDouble((larr_messages.Length - 1)) * loop1)
+                    mobj_pixels(lint_index).X = Convert.ToInt32(PictureBoxCurve.Width / (larr_messages.Length - 1) * lint_index)
                     ' A flat series would divide by zero, so it is drawn at mid-height.
                     If mdbl_max - mdbl_min = 0 Then
-                        mobj_pixels(loop1).Y = Convert.ToInt32(PictureBoxCurve.Height / 2)
+                        mobj_pixels(lint_index).Y = Convert.ToInt32(PictureBoxCurve.Height / 2)
                     Else
                         ' Screen Y grows downward, so max maps to 0 and min to Height: with height
                         ' 88, min 10 and max 20, a value of 15 lands at y = 44.
-                        mobj_pixels(loop1).Y = PictureBoxCurve.Height - Convert.ToInt32(PictureBoxCurve.Height / (mdbl_max - mdbl_min) * (Convert.ToDouble(larr_messages(loop1)) - mdbl_min))
+                        mobj_pixels(lint_index).Y = PictureBoxCurve.Height - Convert.ToInt32(PictureBoxCurve.Height / (mdbl_max - mdbl_min) * (Convert.ToDouble(larr_messages(lint_index)) - mdbl_min))
                     End If
 
-                    li = loop1
                     ' A 2x2 marker centred on the point.
-                    mobj_rects(li).X = mobj_pixels(loop1).X - 1
-                    mobj_rects(li).Y = mobj_pixels(loop1).Y - 1
-                    mobj_rects(li).Width = 2
-                    mobj_rects(li).Height = 2
+                    mobj_rects(lint_index).X = mobj_pixels(lint_index).X - 1
+                    mobj_rects(lint_index).Y = mobj_pixels(lint_index).Y - 1
+                    mobj_rects(lint_index).Width = 2
+                    mobj_rects(lint_index).Height = 2
 
                 Next
 
@@ -112,12 +110,12 @@ Public Class miniGraphForm
                 Dim i As Integer
                 ' Dotted lines at 25, 50 and 75 percent of the height.
                 For i = 25 To 75 Step 25
-                    .DrawLine(lpen, 0, Convert.ToInt32(PictureBoxCurve.Height * i / 100), Convert.ToInt32(PictureBoxCurve.Width), Convert.ToInt32(PictureBoxCurve.Height * i / 100))
+                    .DrawLine(lpen, 0, Convert.ToInt32(PictureBoxCurve.Height * i / 100), PictureBoxCurve.Width, Convert.ToInt32(PictureBoxCurve.Height * i / 100))
                 Next
                 ' One vertical line every 10 samples, scaled to COUNT rather than to the number of
                 ' values held.
                 For i = 10 To miniGraph.COUNT Step 10
-                    .DrawLine(lpen, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), 0, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), Convert.ToInt32(PictureBoxCurve.Height))
+                    .DrawLine(lpen, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), 0, Convert.ToInt32(PictureBoxCurve.Width * i / miniGraph.COUNT), PictureBoxCurve.Height)
                 Next
                 .DrawCurve(lpen, Me.pixels)
                 Using lobj_curvePen As New Pen(Color.Blue, 2), lobj_markPen As New Pen(Color.Black, 2)

@@ -125,7 +125,7 @@ Public Class myRealGain
                         ' The test is strictly greater, so a total equal to the threshold pays the
                         ' fixed fee. Example: 100 shares at 20 is 2000; at 0.5 % that is 10,
                         ' raised to a minimum of 15.
-                        If (aobj_scrollTicker.value * aobj_scrollTicker.qty) > mdbl_brokerThreshold Then
+                        If ldbl_totalPrice > mdbl_brokerThreshold Then
                             ldbl_brokerCost = ldbl_totalPrice * mdbl_brokerPercentage / 100
                             If ldbl_brokerCost < mdbl_brokerMinimum Then ldbl_brokerCost = mdbl_brokerMinimum
                         Else

@@ -61,7 +61,7 @@ Public Class syndicationUpdate
                 ' Also static, so the server answer is cached after the first non-empty read, and
                 ' an empty answer is fetched again on the next error.
                 Static str_fixing As String = ""
-                DirectCast(aobj_scrollTicker, scrollMessage).errorMessage = String.Format(MSG_FIXING, aobj_scrollTicker.name)
+                aobj_scrollTicker.errorMessage = String.Format(MSG_FIXING, aobj_scrollTicker.name)
                 If str_fixing.Length = 0 Then str_fixing = scroller.readWebValue(mstr_url & "?syndications", "", "")
                 If str_fixing.Length > 0 Then
                     Dim xml As New XmlDocument
@@ -72,21 +72,21 @@ Public Class syndicationUpdate
                         Dim xa_name As String = nod_syndication.Attributes("name").Value
                         If aobj_searchPattern.syndication.name.Equals(xa_name) Then
                             lst_done.Add(xa_name)
-                            aobj_searchPattern.syndication.url = CStr(nod_syndication.Attributes("url").Value)
-                            aobj_searchPattern.syndication.username = CStr(nod_syndication.Attributes("username").Value)
-                            aobj_searchPattern.syndication.password = CStr(nod_syndication.Attributes("password").Value)
+                            aobj_searchPattern.syndication.url = nod_syndication.Attributes("url").Value
+                            aobj_searchPattern.syndication.username = nod_syndication.Attributes("username").Value
+                            aobj_searchPattern.syndication.password = nod_syndication.Attributes("password").Value
                             Dim cpt As Integer = 0
                             ' Masks are matched by position: the nth mask node updates
                             ' displayMask(n), and a position with no mask is skipped.
                             For Each nod_mask As XmlNode In nod_syndication.SelectSingleNode(".//masks")
                                 Dim l_mask As syndication.Mask = aobj_searchPattern.syndication.displayMask(cpt)
-                                If l_mask IsNot Nothing Then l_mask.mask = CStr(nod_mask.Attributes("value").Value)
+                                If l_mask IsNot Nothing Then l_mask.mask = nod_mask.Attributes("value").Value
                                 cpt += 1
                             Next
                             For Each nod_pattern As XmlNode In nod_syndication.SelectSingleNode(".//patterns")
                                 ' Patterns are matched by their name attribute, not by order.
-                                Dim l_pattern As syndication.Pattern = aobj_searchPattern.syndication.searchPattern(CStr(nod_pattern.Attributes("name").Value))
-                                If l_pattern IsNot Nothing Then l_pattern.pattern = CStr(nod_pattern.Attributes("value").Value)
+                                Dim l_pattern As syndication.Pattern = aobj_searchPattern.syndication.searchPattern(nod_pattern.Attributes("name").Value)
+                                If l_pattern IsNot Nothing Then l_pattern.pattern = nod_pattern.Attributes("value").Value
                             Next
                         End If
                     Next
@@ -94,8 +94,8 @@ Public Class syndicationUpdate
                 ' Retry is asked for even when no matching syndication was in the answer.
                 abln_retry = True
             Catch ex As Exception
-                ' Any failure, including a missing attribute or a ticker that is not a
-                ' scrollMessage, unhooks the handlers and stops further fixes.
+                ' Any failure, including a missing attribute, unhooks the handlers and stops
+                ' further fixes.
                 enabled = False
             End Try
 
