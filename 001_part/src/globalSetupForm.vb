@@ -32,7 +32,7 @@ Public Class globalSetupForm
         Me.CheckBoxVarImg.Checked = Me.scroller.showVariationImages.Length > 0
     End Sub
 
-    Private Sub globalSetup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub globalSetupForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.LabelBackColor.Text = LABEL_COLOR
         Me.LabelColorAlert.Text = LABEL_COLORALERT
         Me.LabelColorOk.Text = LABEL_COLOROK

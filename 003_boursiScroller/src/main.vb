@@ -25,7 +25,7 @@ Partial Public Class main
     End Sub
 #End Region
 
-#Region "InitializePluginst"
+#Region "InitializePlugins"
     Protected Sub initPlugins()
 
         Dim constArgs() As Object

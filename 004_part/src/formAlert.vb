@@ -36,7 +36,7 @@ Public Class formAlert
         End Set
     End Property
 
-    Private Sub ButtonCLose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click
+    Private Sub ButtonClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonClose.Click
         Me.Close()
     End Sub
 

@@ -423,7 +423,7 @@ Public Class scrollerForm
         Me.TopMost = mobj_menuItemOnTop.Checked
         Me.scroller.onTop = Me.TopMost
     End Sub
-    Private Sub main_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.DoubleClick
+    Private Sub main_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.DoubleClick
         Dim lbln_preventOpen As Boolean = True
         Me.scroller.raiseScrollDoubleClick(Me.scroller.selectedMessage, lbln_preventOpen)
         ' If no handler sets lbln_preventOpen to False, a double-click hides the bar.

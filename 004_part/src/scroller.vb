@@ -67,7 +67,7 @@ Public Class scroller
   Private mobj_messageToBeSyndicated As scrollTicker = Nothing
   Private mbln_paused As Boolean
 
-  Private menu_moveDirection As Direction = Direction.E_RIGHT
+  Private menm_moveDirection As Direction = Direction.E_RIGHT
   Private mobj_colorAlert As New Color
   Private mobj_colorok As New Color
   Private mobj_colorneutral As New Color
@@ -230,10 +230,10 @@ Public Class scroller
 
   Public Property direction() As Direction
     Get
-      Return menu_moveDirection
+      Return menm_moveDirection
     End Get
     Set(ByVal value As Direction)
-      menu_moveDirection = value
+      menm_moveDirection = value
     End Set
   End Property
 
@@ -241,8 +241,8 @@ Public Class scroller
     Get
       Return mbln_paused
     End Get
-    Set(ByVal aln_value As Boolean)
-      mbln_paused = aln_value
+    Set(ByVal abln_value As Boolean)
+      mbln_paused = abln_value
     End Set
   End Property
 
@@ -443,9 +443,9 @@ Public Class scroller
       End If
       Return mdbl_interSpace
     End Get
-    Set(ByVal aint_interSpace As Single)
-      mdbl_interSpace = aint_interSpace
-      xml("//display", "interspace") = aint_interSpace.ToString
+    Set(ByVal adbl_interSpace As Single)
+      mdbl_interSpace = adbl_interSpace
+      xml("//display", "interspace") = adbl_interSpace.ToString
     End Set
   End Property
 
@@ -912,14 +912,14 @@ Public Class scroller
         If mdbl_X > width Then mdbl_X = 0
       End If ' HasError If code.EndIf
 
-      Dim ldbl_abort As Boolean = False
+      Dim lbln_abort As Boolean = False
       ' Handlers get the buffer bitmap before it is copied to the screen. They may draw on it, or
       ' set abort so that nothing is copied at all.
-      RaiseEvent drawing(mobj_bitmap, ldbl_abort)
+      RaiseEvent drawing(mobj_bitmap, lbln_abort)
       ' if event's "abort" param is true, the form will not 
       ' handle the painting stuff. In this case, the form will allow
       ' plugins to draw their stuff rotting the library own content
-      If Not ldbl_abort Then aobj_graphics.DrawImageUnscaled(mobj_bitmap, 0, 0)
+      If Not lbln_abort Then aobj_graphics.DrawImageUnscaled(mobj_bitmap, 0, 0)
 
     Catch ex As InvalidOperationException
       ' this exception appens when the list is deleted in another thread.
@@ -1047,9 +1047,9 @@ Public Class scroller
   Public Function getWebRequest(ByVal astr_url As String, _
                         Optional ByVal astr_userName As String = "", _
                         Optional ByVal astr_password As String = "") As Net.WebRequest
-    Dim labln_abort As Boolean
+    Dim lbln_abort As Boolean
     getWebRequest = Net.WebRequest.Create(astr_url)
-    labln_abort = False
+    lbln_abort = False
     ' The header is sent only when a user name is given. The password may be empty, and
     ' "user:pass" is Base64-encoded as ASCII.
     If astr_userName.Length > 0 Then
@@ -1057,8 +1057,8 @@ Public Class scroller
     End If
     ' A handler can change the request or set abort. An abort returns Nothing, which both readers
     ' check.
-    RaiseEvent httpConnection(getWebRequest, labln_abort)
-    If labln_abort Then getWebRequest = Nothing
+    RaiseEvent httpConnection(getWebRequest, lbln_abort)
+    If lbln_abort Then getWebRequest = Nothing
   End Function
 
   ''' <summary>In the given string all occurrences of {PATTERN} will be replaced

@@ -130,14 +130,14 @@ Public Class xmlConf
 
         mobj_syndications.Clear()
 
-        For Each str_file As Object In Directory.GetFiles(System.AppDomain.CurrentDomain.BaseDirectory)
+        For Each str_file As String In Directory.GetFiles(System.AppDomain.CurrentDomain.BaseDirectory)
 
             ' EndsWith is case-sensitive, so ".XML" files are skipped.
-            If str_file.ToString.EndsWith(".xml") Then
+            If str_file.EndsWith(".xml") Then
 
-                If CInt(mobj_sharedMemory.Contents(Path.GetFileName(str_file.ToString))) = -1 Then
+                If CInt(mobj_sharedMemory.Contents(Path.GetFileName(str_file))) = -1 Then
 
-                    Me.xmlFile = str_file.ToString
+                    Me.xmlFile = str_file
 
                     If mstr_xmlFile IsNot Nothing Then
                         mobj_sharedMemory.Assign(mstr_xmlFile, 1)
@@ -216,16 +216,16 @@ Public Class xmlConf
         ' must be unique because Hashtable.Add throws on a duplicate key.
         For Each syndicationNode As XmlNode In mobj_xml.SelectSingleNode("//syndications")
 
-            Dim th_obj_syndication As New syndication(Me, syndicationNode)
+            Dim lobj_syndication As New syndication(Me, syndicationNode)
 
             For Each maskNode As XmlNode In syndicationNode.SelectSingleNode(".//masks")
-                th_obj_syndication.addMask(maskNode)
+                lobj_syndication.addMask(maskNode)
             Next
 
             For Each patternNode As XmlNode In syndicationNode.SelectSingleNode(".//patterns")
-                th_obj_syndication.addPattern(patternNode)
+                lobj_syndication.addPattern(patternNode)
             Next
-            mobj_syndications.Add(readNodeAttribute(syndicationNode, "name"), th_obj_syndication)
+            mobj_syndications.Add(readNodeAttribute(syndicationNode, "name"), lobj_syndication)
 
         Next
 

@@ -88,30 +88,30 @@ Public Class dataAlert : Inherits boursiScrollerPlugin
         ' Disabled tickers are not checked, so their armed alerts stay armed.
         If aobj_scrollTicker.disabled Then Exit Sub
         ' This assumes linkAlertDataToTicker has already run for this ticker.
-        Dim lobj_tikerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
+        Dim lobj_tickerAlert As tickerAlert = CType(aobj_scrollTicker.additionalData(tickerAlert.ALERT_DATA), tickerAlert)
 
         ' Reaching the threshold exactly fires the alert. The high and low checks are independent,
         ' so one value can fire both.
-        If lobj_tikerAlert.upAlertOk AndAlso adbl_value >= lobj_tikerAlert.upAlert Then
-            If lobj_tikerAlert.popupAlertOk Then
-                Me.scroller.form.alert = String.Format(MSG_UP_ALERT, aobj_scrollTicker.name, adbl_value, lobj_tikerAlert.upAlert, aobj_scrollTicker.currency)
+        If lobj_tickerAlert.upAlertOk AndAlso adbl_value >= lobj_tickerAlert.upAlert Then
+            If lobj_tickerAlert.popupAlertOk Then
+                Me.scroller.form.alert = String.Format(MSG_UP_ALERT, aobj_scrollTicker.name, adbl_value, lobj_tickerAlert.upAlert, aobj_scrollTicker.currency)
             End If
             aobj_scrollTicker.mustBeFlashed = True
             Me.scroller.form.visible = True
             Me.scroller.focusedMessage = aobj_scrollTicker
             ' Disarming makes the alert one-shot. The setter also writes False into the ticker's
             ' xml, and only the form can re-arm the alert.
-            lobj_tikerAlert.upAlertOk = False
+            lobj_tickerAlert.upAlertOk = False
         End If
 
-        If lobj_tikerAlert.downAlertOk AndAlso adbl_value <= lobj_tikerAlert.downAlert Then
-            If lobj_tikerAlert.popupAlertOk Then
-                Me.scroller.form.alert = String.Format(MSG_DOWN_ALERT, aobj_scrollTicker.name, adbl_value, lobj_tikerAlert.downAlert, aobj_scrollTicker.currency)
+        If lobj_tickerAlert.downAlertOk AndAlso adbl_value <= lobj_tickerAlert.downAlert Then
+            If lobj_tickerAlert.popupAlertOk Then
+                Me.scroller.form.alert = String.Format(MSG_DOWN_ALERT, aobj_scrollTicker.name, adbl_value, lobj_tickerAlert.downAlert, aobj_scrollTicker.currency)
             End If
             aobj_scrollTicker.mustBeFlashed = True
             Me.scroller.form.visible = True
             Me.scroller.focusedMessage = aobj_scrollTicker
-            lobj_tikerAlert.downAlertOk = False
+            lobj_tickerAlert.downAlertOk = False
         End If
 
     End Sub

@@ -20,7 +20,7 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
 
     End Sub
 
-    Private Sub dataAlert_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub dataAlertForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ButtonSave.Text = BTN_SAVE
         CheckBoxAlertDown.Text = dataAlert.LABEL_DOWNALERT
@@ -121,7 +121,7 @@ Public Class dataAlertForm : Inherits boursiScrollerFormPlugin
     ''' This handler is shared by all five controls. A threshold box is editable only while its
     ''' checkbox is checked, but its text is still parsed on save.
     ''' </summary>
-    Private Sub CheckBoxAlertPopup_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxAlertPopup.CheckedChanged, CheckBoxAlertUp.CheckedChanged, TextBoxUp.TextChanged, CheckBoxAlertDown.CheckedChanged, TextBoxDown.TextChanged
+    Private Sub AlertSettings_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxAlertPopup.CheckedChanged, CheckBoxAlertUp.CheckedChanged, TextBoxUp.TextChanged, CheckBoxAlertDown.CheckedChanged, TextBoxDown.TextChanged
 
         Me.ButtonSave.Enabled = True
         Me.TextBoxUp.Enabled = Me.CheckBoxAlertUp.Checked

@@ -95,10 +95,10 @@ Public Class myRealGain
 
         ' With the default "my_gain", the net result replaces the gain it was computed from.
         mstr_impactedPattern = initSpecificString("impactedpattern", "my_gain")
-        initMenu(MENU_REALGAIN, AddressOf Me.MenuItemSimuTrans_Click, -1)
+        initMenu(MENU_REALGAIN, AddressOf Me.MenuItemRealGain_Click, -1)
     End Sub
 
-    Private Sub MenuItemSimuTrans_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub MenuItemRealGain_Click(ByVal sender As Object, ByVal e As EventArgs)
         fnc.showForm(New myRealGainForm(Me))
     End Sub
 

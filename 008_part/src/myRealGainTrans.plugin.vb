@@ -18,7 +18,7 @@ Public Class myRealGainForm
 
     End Sub
 
-    Private Sub simuTransForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub myRealGainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ButtonSave.Text = constants.BTN_SAVE
 
         Me.LabelPrice.Text = Me.mobj_myRealGain.initSpecificString("label_brokerprice", "prix transaction")
@@ -82,7 +82,7 @@ Public Class myRealGainForm
     ''' <summary>
     ''' Any edit to any input enables Save.
     ''' </summary>
-    Private Sub TextBoxPattern_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxPattern.TextChanged, TextBoxPercentage.TextChanged, RadioButtonPercentage.CheckedChanged, TextBoxMinimum.TextChanged, RadioButtonThresholdPrice.CheckedChanged, RadioButtonSimplePrice.CheckedChanged, TextBoxThreshold.TextChanged, TextBoxPrice.TextChanged
+    Private Sub FeeSettings_Changed(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxPattern.TextChanged, TextBoxPercentage.TextChanged, RadioButtonPercentage.CheckedChanged, TextBoxMinimum.TextChanged, RadioButtonThresholdPrice.CheckedChanged, RadioButtonSimplePrice.CheckedChanged, TextBoxThreshold.TextChanged, TextBoxPrice.TextChanged
         Me.ButtonSave.Enabled = True
     End Sub
 

@@ -75,13 +75,13 @@ Public Class syndicationUpdate
                             aobj_searchPattern.syndication.url = nod_syndication.Attributes("url").Value
                             aobj_searchPattern.syndication.username = nod_syndication.Attributes("username").Value
                             aobj_searchPattern.syndication.password = nod_syndication.Attributes("password").Value
-                            Dim cpt As Integer = 0
+                            Dim lint_maskIndex As Integer = 0
                             ' Masks are matched by position: the nth mask node updates
                             ' displayMask(n), and a position with no mask is skipped.
                             For Each nod_mask As XmlNode In nod_syndication.SelectSingleNode(".//masks")
-                                Dim l_mask As syndication.Mask = aobj_searchPattern.syndication.displayMask(cpt)
+                                Dim l_mask As syndication.Mask = aobj_searchPattern.syndication.displayMask(lint_maskIndex)
                                 If l_mask IsNot Nothing Then l_mask.mask = nod_mask.Attributes("value").Value
-                                cpt += 1
+                                lint_maskIndex += 1
                             Next
                             For Each nod_pattern As XmlNode In nod_syndication.SelectSingleNode(".//patterns")
                                 ' Patterns are matched by their name attribute, not by order.
