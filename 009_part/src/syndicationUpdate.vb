@@ -3,7 +3,7 @@ Imports System.Xml
 
 ''' -----------------------------------------------------------------------------
 ''' Project	 : syndicationUpdate
-''' Class	 : syndicationUpdate.controler
+''' Class	 : syndicationUpdate
 ''' 
 ''' -----------------------------------------------------------------------------
 ''' <remarks>
