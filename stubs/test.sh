@@ -10,5 +10,5 @@ xdotool search --class trayer >/dev/null 2>&1 || { trayer --edge bottom --align 
 MONO_IOMAP=all timeout -k 10 900 mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" tests.dll -noshadow -parallel none "$@"
 status=$?
 # The tests write their own settings here; the start then finds the shipped file again.
-cp "$here/003_boursiScroller/src/boursiScroller.xml" boursiScroller.xml
+cp "$here/boursiScroller/src/boursiScroller.xml" boursiScroller.xml
 exit $status

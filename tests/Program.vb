@@ -66,7 +66,7 @@ Public Module Program
 
     ''' <summary>Shipped settings, with quotes every second; edit changes the text first.</summary>
     Public Sub ResetSettings(Optional ByVal edit As Func(Of String, String) = Nothing)
-        Dim lstr_xml As String = File.ReadAllText(Path.Combine(Folder, "..", "003_boursiScroller", "src", "boursiScroller.xml"))
+        Dim lstr_xml As String = File.ReadAllText(Path.Combine(Folder, "..", "boursiScroller", "src", "boursiScroller.xml"))
         lstr_xml = lstr_xml.Replace("refreshtime=""30""", "refreshtime=""1""")
         If edit IsNot Nothing Then lstr_xml = edit(lstr_xml)
         File.WriteAllText(Path.Combine(Folder, "boursiScroller.xml"), lstr_xml)
