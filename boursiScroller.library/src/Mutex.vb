@@ -47,7 +47,7 @@ Friend NotInheritable Class Mutex
 
         ' A DACL that is present (1) but null (zero pointer) grants every access, so processes
         ' under other accounts can open the same named mutex.
-        result = ApiHelper.SetSecurityDescriptorDacl(sd, 1, New System.IntPtr(0), 0)
+        result = ApiHelper.SetSecurityDescriptorDacl(sd, 1, IntPtr.Zero, 0)
 
         If result = 0 Then
             Throw New Exception("SetSecurityDescriptorDacl failed: " & ApiHelper.GetWin32ErrorMessage(Marshal.GetLastWin32Error()))
@@ -130,9 +130,7 @@ Friend NotInheritable Class Mutex
         SyncLock (Me)
 
             If mMutex <> 0 Then
-                Dim h As New System.IntPtr(mMutex)
-
-                ApiHelper.CloseHandle(h)
+                ApiHelper.CloseHandle(New System.IntPtr(mMutex))
 
                 mMutex = 0
             End If

@@ -503,7 +503,7 @@ Public Class scrollerForm
     End Sub
     Private Sub MenuItemDeleteMessage_Click(ByVal sender As Object, ByVal e As EventArgs)
         Try
-            Me.scroller.deleteMessage(CType(Me.scroller.selectedMessage, scrollMessage))
+            Me.scroller.deleteMessage(Me.scroller.selectedMessage)
         Catch x As Exception
 
         End Try
